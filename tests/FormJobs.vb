@@ -59,6 +59,9 @@ Public Class FormJobs
         Assert.NotNull(form.BackgroundImage)
         Assert.Equal(4, form.Controls.OfType(Of Button).Count(Function(b) b.Image IsNot Nothing))
         Assert.Equal(4, form.Controls.OfType(Of PictureBox).Count(Function(p) p.Image IsNot Nothing))
+        Dim resources As Type = GetType(frmAttachToOmega).Assembly.GetType("AttachToOmega.My.Resources.Resources")
+        Assert.All(resources.GetProperties(BindingFlags.NonPublic Or BindingFlags.Static).Where(Function(p) p.PropertyType Is GetType(Drawing.Bitmap)),
+                   Sub(p) Assert.NotNull(p.GetValue(Nothing)))
     End Sub
 
     <Fact>
