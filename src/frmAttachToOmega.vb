@@ -72,11 +72,12 @@ Public Class frmAttachToOmega
             Dim com As New SqlCommand(sSql)
             com.Connection = cnSQL
             Dim rows As Integer = com.ExecuteNonQuery()
-            CloseConnection()
             Return True 'Successfull
         Catch ex As Exception
             MsgBox(ex.Message)
             Return False  'Error
+        Finally
+            CloseConnection()
         End Try
     End Function
 

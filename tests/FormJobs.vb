@@ -107,8 +107,13 @@ Public Class FormJobs
     Public Sub RefusalsShowTheServerMessageAndStoreNothing()
         Dim data As String = Environment.CurrentDirectory & "\OMEGADb.MDF"
         Using form As New frmAttachToOmega()
-            ' Mono's SqlException.Message repeats the server's message, so each box starts with it.
-            Dim refused = Sub(button As String, message As String) Assert.StartsWith(message, Assert.Single(Click(form, button)))
+            ' Mono's SqlException.Message repeats the server's message, so each box starts with it;
+            ' the connection to master is closed again after it.
+            Dim connection As FieldInfo = GetType(frmAttachToOmega).GetField("cnSQL", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim refused = Sub(button As String, message As String)
+                              Assert.StartsWith(message, Assert.Single(Click(form, button)))
+                              Assert.Equal(ConnectionState.Closed, CType(connection.GetValue(form), SqlClient.SqlConnection).State)
+                          End Sub
             refused("Button2", "The database 'OMEGADB' does not exist. Supply a valid database name. To see available databases, use sys.databases.")
             SqlServerStandIn.Instances("MSSQLSERVER").Add("OTHER", {data, Environment.CurrentDirectory & "\OMEGADb_log.ldf"})
             refused("btnAttachOmega", "Unable to open the physical file """ & data & """. Operating system error 32: ""32(The process cannot access the file because it is being used by another process.)"".")
