@@ -5,22 +5,22 @@ Public Class frmAttachToOmega
 
     Dim cnSQL As SqlConnection
     Dim Cm As New SqlCommand
-    Dim OLE32 As String = "Kernel32"
+    Dim EncryptionPrefix As String = "Kernel32"
     Public ConnectType As Integer = 0
 #Region " Encrypt and Decrypt "
     ''' <summary>
-    ''' Stored values are the UTF-8 bytes of OLE32 followed by the text, Base64-encoded, e.g. "ab"
-    ''' becomes the 10 bytes of "Kernel32ab", or 16 Base64 characters. Changing OLE32 makes existing
+    ''' Stored values are the UTF-8 bytes of EncryptionPrefix followed by the text, Base64-encoded, e.g. "ab"
+    ''' becomes the 10 bytes of "Kernel32ab", or 16 Base64 characters. Changing EncryptionPrefix makes existing
     ''' registry values unreadable.
     ''' </summary>
     Function EncryptData(ByVal Pass As String) As String
-        Return Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(OLE32 & Pass))
+        Return Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(EncryptionPrefix & Pass))
     End Function
     Function DecryptData(ByVal Pass As String) As String
         Try
-            ' Strips exactly OLE32.Length characters, so it must match the prefix used by
+            ' Strips exactly EncryptionPrefix.Length characters, so it must match the prefix used by
             ' EncryptData.
-            Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(Pass)).Remove(0, OLE32.Length)
+            Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(Pass)).Remove(0, EncryptionPrefix.Length)
         Catch ex As Exception
             ' Missing, non-Base64 or too-short values return this message instead of throwing, and
             ' callers receive it as the connection string.
