@@ -4,7 +4,6 @@ Imports System.Data.SqlClient
 Public Class frmAttachToOmega
 
     Dim cnSQL As SqlConnection
-    Dim Cm As New SqlCommand
     Dim EncryptionPrefix As String = "Kernel32"
     Public ConnectType As Integer = 0
 #Region " Encrypt and Decrypt "
@@ -71,7 +70,7 @@ Public Class frmAttachToOmega
             OpenConnection()
             Dim com As New SqlCommand(sSql)
             com.Connection = cnSQL
-            Dim rows As Integer = com.ExecuteNonQuery()
+            com.ExecuteNonQuery()
             Return True 'Successfull
         Catch ex As Exception
             MsgBox(ex.Message)
