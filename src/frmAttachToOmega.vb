@@ -35,7 +35,7 @@ Public Class frmAttachToOmega
     ''' </summary>
     Public SqlConnectionString As String = DecryptData(My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WelleTia\Products\SAM", "4.0", ""))
 
-    Private Function AttachtoDatabase(ByVal ServerName As String, ByVal DatabaseName As String, ByVal DatabaseAddress As String, ByVal LogFileAddress As String) As Boolean
+    Private Function AttachToDatabase(ByVal ServerName As String, ByVal DatabaseName As String, ByVal DatabaseAddress As String, ByVal LogFileAddress As String) As Boolean
         Try
             ' Attach and detach run from master using Windows authentication.
             cnSQL = New SqlConnection("Data Source=" & ServerName & ";Initial Catalog=Master;Persist Security Info=False;Integrated Security=SSPI ")
@@ -94,7 +94,7 @@ Public Class frmAttachToOmega
 
     Private Sub btnAttachOmega_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAttachOmega.Click
         ' The files are looked for in the current working directory, not the executable's folder.
-        If AttachtoDatabase(".\SQLExpress", "OMEGADB", My.Computer.FileSystem.CurrentDirectory & "\OMEGADb.MDF", My.Computer.FileSystem.CurrentDirectory & "\OMEGADb_log.ldf") Then
+        If AttachToDatabase(".\SQLExpress", "OMEGADB", My.Computer.FileSystem.CurrentDirectory & "\OMEGADb.MDF", My.Computer.FileSystem.CurrentDirectory & "\OMEGADb_log.ldf") Then
             MsgBox("Database Attached ...", MsgBoxStyle.Information, "")
             ' Written only after a successful attach. Writing under HKEY_LOCAL_MACHINE needs
             ' administrative rights.
@@ -110,7 +110,7 @@ Public Class frmAttachToOmega
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        If AttachtoDatabase(".", "OMEGADB", My.Computer.FileSystem.CurrentDirectory & "\OMEGADb.MDF", My.Computer.FileSystem.CurrentDirectory & "\OMEGADb_log.ldf") Then
+        If AttachToDatabase(".", "OMEGADB", My.Computer.FileSystem.CurrentDirectory & "\OMEGADb.MDF", My.Computer.FileSystem.CurrentDirectory & "\OMEGADb_log.ldf") Then
             MsgBox("Database Attached ...", MsgBoxStyle.Information, "")
             My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WelleTia\Products\SAM", "4.0", EncryptData("Data Source=.;Initial Catalog=OMEGADb;Persist Security Info=False;Integrated Security=SSPI "))
             My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WelleTia\Products\SAM", "5.0", EncryptData("Data Source=.;Initial Catalog=OMEGADb;Persist Security Info=False;Integrated Security=SSPI "))
